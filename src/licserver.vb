@@ -269,6 +269,27 @@ Public Class licserver
         Public Sub removeperiods()
             Me.periods.Clear()
         End Sub
+        ''' <summary>
+        ''' One entry per user@host, in the order of each one's first checkout, holding the time of
+        ''' all its periods summed. Start, end and notice stay empty.
+        ''' </summary>
+        Public Function evaluate() As period.period_data()
+            Dim ids As New List(Of String)
+            Dim result As New List(Of period.period_data)
+            For Each p As period In Me.getperiods
+                Dim dat As period.period_data = p.getdata
+                Dim i As Integer = ids.IndexOf(p.id)
+                If i = -1 Then
+                    ids.Add(p.id)
+                    result.Add(New period.period_data(dat.user, dat.host, Nothing, Nothing, dat.time, ""))
+                Else
+                    Dim sum As period.period_data = result(i)
+                    sum.time = sum.time.Add(dat.time)
+                    result(i) = sum
+                End If
+            Next
+            Return result.ToArray
+        End Function
         Public Class period
             Private p_start As New Date
             Private p_end As New Date

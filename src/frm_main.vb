@@ -68,6 +68,10 @@ Public Class frm_main
             i += 1
         End While
         lst_log.Items.Add(lstsprt)
+        ' The user chooses the files to watch. Shown only after the pairing above, as OK refills
+        ' logfiles with the checked files alone.
+        Dim choice As frm_logs = New frm_logs(logfiles)
+        choice.ShowDialog()
         While logfiles.Count > 0
             watch_logfile(logfiles.Pop)
         End While
@@ -153,9 +157,9 @@ Public Class frm_main
     End Sub
 
     ''' <summary>
-    ''' Duplicates are found by exact path string. The watcher has no SynchronizingObject, so
-    ''' lf_changed runs on a pool thread; this is why the write and scroll helpers check
-    ''' InvokeRequired.
+    ''' Duplicates are found by exact path string. The form is the watcher's SynchronizingObject,
+    ''' so lf_changed runs on the form's thread, one change event at a time. Reading the log is an
+    ''' access itself, so LastAccess is not watched.
     ''' </summary>
     Public Sub watch_logfile(ByVal lf As String)
         If watched.Contains(lf) Then
@@ -165,7 +169,8 @@ Public Class frm_main
             Dim dir As String = Path.GetDirectoryName(lf)
             lf = Path.GetFileName(lf)
             Dim watcher As FileSystemWatcher = New FileSystemWatcher(dir, lf)
-            watcher.NotifyFilter = NotifyFilters.Size Or NotifyFilters.LastWrite Or NotifyFilters.LastAccess
+            watcher.NotifyFilter = NotifyFilters.Size Or NotifyFilters.LastWrite
+            watcher.SynchronizingObject = Me
             AddHandler watcher.Changed, AddressOf lf_changed
 
             watcher.EnableRaisingEvents = True
@@ -395,14 +400,14 @@ Public Class frm_main
             Dim end_string As String = ""
             ' Walks back over lines that start with the same 8 characters. line_cnt counts them
             ' plus the first line that differs. Running past the first line sets lastloggedline to
-            ' -1.
+            ' -1. The first line has no break before it and starts at 0.
             Do
                 itr -= 1
-                If itr < 0 Then
+                If itr < -1 Then
                     lastserver.lastloggedline = -1
                     Exit Do
                 End If
-                posStart = allMatches(itr).Index + allMatches(itr).Length
+                posStart = If(itr = -1, 0, allMatches(itr).Index + allMatches(itr).Length)
                 end_string = allLines.ToString.Substring(posStart, 8)
                 line_cnt += 1
             Loop While end_string = start_string
@@ -946,7 +951,7 @@ Public Class frm_main
 
     Public Sub write2lstlog(ByVal item As Object)
         If lst_log.InvokeRequired Then
-            ' Calls from the watcher thread are marshalled to the UI thread. Invoke waits until
+            ' Calls from another thread are marshalled to the UI thread. Invoke waits until
             ' the item is added.
             Dim d As SetListBoxCallback = New SetListBoxCallback(AddressOf add_safe_item2lst)
             Me.Invoke(d, New Object() {item})

@@ -468,6 +468,10 @@ Public Class frm_main
                 Return lines_arr(i + 1).tsdate.Date
             End If
         Next
+        ' The last (or only) marker covers every line from it on.
+        If lines_arr.Length > 0 AndAlso linenr >= lines_arr(lines_arr.Length - 1).linenr Then
+            Return lines_arr(lines_arr.Length - 1).tsdate.Date
+        End If
 
         Return result
     End Function

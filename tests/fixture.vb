@@ -36,7 +36,8 @@ Public Module fixture
     ''' them, and returns both paths.
     ''' </summary>
     Function write_files(ByVal ParamArray log_lines() As String) As String()
-        ' Each test begins here: what an earlier test left unanswered stays so.
+        ' Each test begins here: dialogs that an earlier test waited for and never saw are no
+        ' longer answered.
         For Each t As Timer In timers
             t.Stop()
         Next

@@ -181,10 +181,9 @@ Public Class licserver
                     End If
                 End If
 
+                ' The first stamp dates the lines from the start of the log.
                 If ts_last Is Nothing Then
-                    If d_diff_n.TotalDays = 1 Then
-                        ts_result.Push(New timestamp(ts.tsdate, 0, True))
-                    End If
+                    ts_result.Push(New timestamp(ts.tsdate, 0, True))
                 End If
 
             End If

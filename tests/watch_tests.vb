@@ -67,8 +67,9 @@ Public Class watch_tests
         w.btn_reread.PerformClick()
         w.btn_reread.PerformClick()
 
+        Dim day1 As String = New Date(2026, 12, 1).ToShortDateString
         Dim day2 As String = New Date(2026, 12, 2).ToShortDateString
-        Assert.Equal({day2 & "|00:10:00|ugslmd|solid|OUT|ann|pc2|", day2 & "|01:00:00|ugslmd|solid|IN|ann|pc2|"}, rows(w.lsv_watch).Skip(1))
+        Assert.Equal({day1 & "|23:50:00|ugslmd|NX13100N|OUT|joe|pc1|", day2 & "|00:10:00|ugslmd|solid|OUT|ann|pc2|", day2 & "|01:00:00|ugslmd|solid|IN|ann|pc2|"}, rows(w.lsv_watch))
         w.men_btn_list_lic.PerformClick()
         Assert.Equal({"ugslmd|NX13100N|1|1", "ugslmd|solid|0|1"}, rows(w.lsv_lic).Where(Function(r) Not r.EndsWith("|0|0")))
         w.Close()

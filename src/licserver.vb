@@ -53,7 +53,8 @@ Public Class licserver
         Me.licenses.Push(New license(f_name))
     End Sub
     Public Sub addcomponents2licenses()
-        For Each pck As package In Me.packages
+        ' Only the package just read: the earlier ones have added theirs already.
+        For Each pck As package In {Me.packages.Peek}
             Dim components() As String = pck.components.ToArray
             ' Reversing puts the components in the order they were added to the package.
             Array.Reverse(components)

@@ -180,7 +180,7 @@ Public Class frm_main
 
     ''' <summary>
     ''' VENDOR, PACKAGE, INCREMENT and FEATURE lines apply to the most recent SERVER line, so a
-    ''' SERVER line must come first. Lines starting with "#" and empty lines are skipped.
+    ''' SERVER line must come first. Lines starting with "#" and blank lines are skipped.
     ''' </summary>
     Public Sub get_lics(ByVal lic_file As String, ByVal log_file As String)
         lst_log.Items.Add("using licensefile " & lic_file)
@@ -196,7 +196,7 @@ Public Class frm_main
 
         Do
             line = sr.ReadLine()
-            If Not (line.StartsWith("#") Or line.Length = 0) Then
+            If Not (line.StartsWith("#") Or line.Trim.Length = 0) Then
                 Dim words() As String = line.Split(sprt, StringSplitOptions.RemoveEmptyEntries)
                 Select Case words(0)
                     Case "SERVER"
@@ -257,12 +257,14 @@ Public Class frm_main
 
     ''' <summary>
     ''' Appends following lines until one whose last word is not "\", with no separator. Backslashes
-    ''' and leading blanks stay in the result, e.g. "A b \" and "  c" give "A b \  c". linenr grows
-    ''' by one per line read; callers that omit it get the -1 default.
+    ''' and leading blanks stay in the result, e.g. "A b \" and "  c" give "A b \  c". A line that
+    ''' does not end in "\" is returned as it is. linenr grows by one per line read; callers that
+    ''' omit it get the -1 default.
     ''' </summary>
     Public Function readline2end(ByVal line As String, ByVal sr As System.IO.StreamReader, Optional ByRef linenr As Long = -1) As String
         Dim val As String
         Dim total As String = line
+        If Not line.EndsWith("\") Then Return total
         Do
             line = sr.ReadLine
             linenr += 1

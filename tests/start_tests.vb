@@ -39,14 +39,17 @@ Public Class start_tests
     <Fact>
     Public Sub load_makes_each_license_of_the_file_a_license_of_its_server()
         Dim files() As String = write_files(" 8:00:00 (lmgrd) TIMESTAMP 12/1/2026")
-        ' A second package, whose components are added once, after the first package's.
-        File.AppendAllText(files(0), "PACKAGE NX13200N ugslmd 31.0 ABCDEF COMPONENTS=""cam_base \" & vbLf & "  cam_expert"" OPTIONS=SUITE" & vbLf)
+        ' A second package, whose components are added once, after the first package's; a line of
+        ' spaces, and entries on a single line, the last one ending the file.
+        File.AppendAllText(files(0), "   " & vbLf & "FEATURE single ugslmd 31.0 permanent 1" & vbLf &
+                           "PACKAGE NX13200N ugslmd 31.0 ABCDEF COMPONENTS=""cam_base \" & vbLf & "  cam_expert"" OPTIONS=SUITE" & vbLf &
+                           "FEATURE last ugslmd 31.0 permanent 1" & vbLf)
         Dim w As frm_main = start(files)
         Assert.Equal("using licensefile " & files(0), w.lst_log.Items(0))
         Assert.Equal("ugslmd", w.men_cmb_srv.SelectedItem)
 
         w.men_btn_list_lic.PerformClick()
-        Assert.Equal({"NX13100N", "gateway", "drafting", "solid", "viewer", "NX13200N", "cam_base", "cam_expert"}, w.lsv_lic.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+        Assert.Equal({"NX13100N", "gateway", "drafting", "solid", "viewer", "single", "NX13200N", "cam_base", "cam_expert", "last"}, w.lsv_lic.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
         w.Close()
     End Sub
 

@@ -246,13 +246,13 @@ Public Class licserver
         ''' <summary>
         ''' Acts only when e_item names this license. The count drops before the search, so it falls
         ''' even when no period matches and only a message is written. Periods are searched newest
-        ''' first, so the latest one for user@host is the one finished.
+        ''' first, so the latest open one for user@host is the one finished.
         ''' </summary>
         Public Sub check_in(ByVal e_date As Date, ByVal e_user As String, ByVal e_host As String, ByRef e_notice As String, ByVal e_item As String)
             If Me.name = e_item Then
                 Me.ischeckedout -= 1
                 For Each p As period In Me.periods
-                    If p.id = (e_user & "@" & e_host) Then
+                    If p.id = (e_user & "@" & e_host) AndAlso p.getdata.p_end = Nothing Then
                         p.finish(e_date, e_user, e_host, e_notice)
                         Exit Sub
                     End If

@@ -46,6 +46,20 @@ Public Class evaluation_tests
     End Sub
 
     <Fact>
+    Public Sub detailed_usage_finishes_each_of_two_checkouts_of_one_user()
+        Dim w As frm_main = start(write_files(" 8:00:00 (lmgrd) TIMESTAMP 12/1/2026",
+                                              " 9:00:00 (ugslmd) OUT: ""solid"" joe@pc1",
+                                              " 9:10:00 (ugslmd) OUT: ""solid"" joe@pc1",
+                                              " 9:20:00 (ugslmd) IN: ""solid"" joe@pc1",
+                                              " 9:30:00 (ugslmd) IN: ""solid"" joe@pc1"))
+        w.btn_reread.PerformClick()
+        w.men_btn_det.PerformClick()
+        Assert.Equal({"ugslmd|solid|joe|pc1|" & at(1, 9, 0) & "|" & at(1, 9, 30) & "|00:30:00|",
+                      "||joe|pc1|" & at(1, 9, 10) & "|" & at(1, 9, 20) & "|00:10:00|"}, rows(w.lsv_log))
+        w.Close()
+    End Sub
+
+    <Fact>
     Public Sub usage_summary_sums_the_periods_of_each_user()
         Dim w As frm_main = reread()
         w.men_btn_sum.PerformClick()

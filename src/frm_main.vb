@@ -394,10 +394,10 @@ Public Class frm_main
             allMatches = allLinesAfterRepair.Matches(allLines.ToString)
             Dim line_cnt As Integer = 1
             ' With the text ending in CR LF, Count - 2 is the break before the last line, so
-            ' posStart is where that line begins. 8 characters cover the time field, e.g.
-            ' "10:15:30" or " 9:15:30".
+            ' posStart is where that line begins; with no break before it, the line starts at 0.
+            ' 8 characters cover the time field, e.g. "10:15:30" or " 9:15:30".
             Dim itr As Integer = allMatches.Count - 2
-            Dim posStart As Integer = allMatches(itr).Index + allMatches(itr).Length
+            Dim posStart As Integer = If(itr < 0, 0, allMatches(itr).Index + allMatches(itr).Length)
             Dim start_string As String = allLines.ToString.Substring(posStart, 8)
             Dim end_string As String = ""
             ' Walks back over lines that start with the same 8 characters. line_cnt counts them

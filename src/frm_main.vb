@@ -281,6 +281,8 @@ Public Class frm_main
         Dim yesterday As TimeSpan
         Dim text1 As String = "File "
         Dim text2 As String = " has changed"
+        Dim tempFiles As String = Nothing
+        Dim lfs As FileStream = Nothing
 
         Try
             ' Only btn_reread passes Created, and it changes the message alone.
@@ -303,10 +305,10 @@ Public Class frm_main
             If lastserver Is Nothing Then Exit Sub
 
             'Create copy of logfile
-            Dim tempFiles As String = Path.GetTempFileName
+            tempFiles = Path.GetTempFileName
             IO.File.Copy(e.FullPath, tempFiles, True)
 
-            Dim lfs As FileStream = New FileStream(tempFiles, FileMode.Open, FileAccess.ReadWrite)
+            lfs = New FileStream(tempFiles, FileMode.Open, FileAccess.ReadWrite)
             Dim lsr As System.IO.StreamReader = New System.IO.StreamReader(lfs)
             Dim lines_arr() As licserver.timestamp = {}
 
@@ -447,6 +449,9 @@ Public Class frm_main
             lfs.Close()
             IO.File.Delete(tempFiles)
         Catch exc As Exception
+            ' The copy is closed and deleted after an error too.
+            If Not lfs Is Nothing Then lfs.Close()
+            If Not tempFiles Is Nothing Then IO.File.Delete(tempFiles)
             MessageBox.Show(exc.Message)
         End Try
 

@@ -31,6 +31,12 @@ Public Class frm_main
     Private scrollstate As Hashtable = New Hashtable(4)
     Private logfiles As Stack(Of String)
     Private licfiles As Stack(Of String)
+    ''' <summary>
+    ''' True while Reread reads a log. A change event that the DoEvents in checktimestamps lets in
+    ''' meanwhile is left out: Reread reads the whole log, and what is written after its copy is
+    ''' read at the next change.
+    ''' </summary>
+    Private rereading As Boolean
 
     ''' <summary>
     ''' Both stacks are emptied in Load.
@@ -283,6 +289,7 @@ Public Class frm_main
         Dim text2 As String = " has changed"
         Dim tempFiles As String = Nothing
         Dim lfs As FileStream = Nothing
+        If rereading AndAlso Not sender Is Nothing Then Exit Sub
 
         Try
             ' Only btn_reread passes Created, and it changes the message alone.
@@ -614,7 +621,9 @@ Public Class frm_main
             ' Redraw is held while many rows may be added.
             lsv_watch.BeginUpdate()
             lst_log.BeginUpdate()
+            rereading = True
             lf_changed(Nothing, arg)
+            rereading = False
             lsv_watch.EndUpdate()
             lst_log.EndUpdate()
         Next

@@ -76,6 +76,22 @@ Public Class watch_tests
     End Sub
 
     <Fact>
+    Public Sub reread_is_not_cut_short_by_a_change_of_the_log()
+        Dim files() As String = write_files(" 8:00:00 (lmgrd) TIMESTAMP 12/1/2026",
+                                            " 9:00:00 (ugslmd) OUT: ""NX13100N"" joe@pc1")
+        Dim w As frm_main = start(files)
+        ' The change event waits on the window's thread while Reread runs.
+        File.AppendAllText(files(1), " 9:10:00 (ugslmd) OUT: ""solid"" ann@pc2" & vbCrLf)
+        Threading.Thread.Sleep(500)
+        w.btn_reread.PerformClick()
+        wait_for(Function() False, 500)
+
+        Dim day1 As String = New Date(2026, 12, 1).ToShortDateString
+        Assert.Equal({day1 & "|09:00:00|ugslmd|NX13100N|OUT|joe|pc1|", day1 & "|09:10:00|ugslmd|solid|OUT|ann|pc2|"}, rows(w.lsv_watch))
+        w.Close()
+    End Sub
+
+    <Fact>
     Public Sub reread_reports_an_entry_it_cannot_read_and_does_not_count_it()
         Dim files() As String = write_files(" 8:00:00 (lmgrd) TIMESTAMP 12/1/2026",
                                             " 9:00:00 (ugslmd) OUT: ""NX13100N"" joe",

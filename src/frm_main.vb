@@ -500,19 +500,19 @@ Public Class frm_main
         If words.Length < 3 Then
             Return True
         End If
-        Dim user As String = words(1).Replace("(", "").Replace(")", "")
+        Dim service As String = words(1).Replace("(", "").Replace(")", "")
         ' Colons are removed so "IN:" and "OUT:" match the cases.
         Dim keywrd As String = words(2).Replace(":", "")
         Dim item As String = ""
+        Dim user As String = ""
         Dim host As String = ""
-        Dim user_host As String = ""
         Dim notice As String = ""
         Dim sep As Char() = {""""}
         Dim a_date As Date
-        Dim current_date As Boolean
+        Dim parse As Boolean
         Try
-            current_date = Date.TryParse(words(0), a_date)
-            If Not current_date Then Return False
+            parse = Date.TryParse(words(0), a_date)
+            If Not parse Then Return False
             ' The entry's time of day is added to the date chosen by getdate.
             Dim n_date As Date = ldate.Add(a_date.TimeOfDay)
 
@@ -522,8 +522,8 @@ Public Class frm_main
                     item = words(3).Trim(sep)
                     ' A field without "@" makes Substring throw ArgumentOutOfRangeException, which
                     ' is caught below and fails the line.
-                    host = words(4).Substring(0, words(4).IndexOf("@"))
-                    user_host = words(4).Substring(words(4).IndexOf("@") + 1)
+                    user = words(4).Substring(0, words(4).IndexOf("@"))
+                    host = words(4).Substring(words(4).IndexOf("@") + 1)
                     If words.Length > 5 Then
                         notice = words(5)
                     End If
@@ -532,25 +532,23 @@ Public Class frm_main
                     ' timed.
                     Dim li As licserver.license = srv.getlicense(item)
                     If Not li Is Nothing Then
-                        li.check_in(n_date, host, user_host, notice, item)
+                        li.check_in(n_date, user, host, notice, item)
                     End If
-                    ' By write2watch's parameter order, words(1) without parentheses fills Server,
-                    ' the part before "@" fills User and the part after fills Host.
-                    write2watch(n_date, user, item, keywrd, host, user_host, notice)
+                    write2watch(n_date, service, item, keywrd, user, host, notice)
                 Case "OUT"
                     write2lstlog(ldate.Date.ToShortDateString.PadRight(20) & line)
                     item = words(3).Trim(sep)
-                    host = words(4).Substring(0, words(4).IndexOf("@"))
-                    user_host = words(4).Substring(words(4).IndexOf("@") + 1)
+                    user = words(4).Substring(0, words(4).IndexOf("@"))
+                    host = words(4).Substring(words(4).IndexOf("@") + 1)
                     If words.Length > 5 Then
                         notice = words(5)
                     End If
 
                     Dim li As licserver.license = srv.getlicense(item)
                     If Not li Is Nothing Then
-                        li.check_out(n_date, host, user_host, notice)
+                        li.check_out(n_date, user, host, notice)
                     End If
-                    write2watch(n_date, user, item, keywrd, host, user_host, notice)
+                    write2watch(n_date, service, item, keywrd, user, host, notice)
                 Case "TIMESTAMP"
                     write2lstlog(ldate.Date.ToShortDateString.PadRight(20) & line)
             End Select

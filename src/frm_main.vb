@@ -65,12 +65,12 @@ Public Class frm_main
         Me.Text = Me.Text & ", started at " & n
 
         ' Taken before the loop below empties logfiles. read_reg pushes log and license paths in
-        ' pairs, and ToArray lists items in Pop order, so lics(i) is the log file of the i-th
+        ' pairs, and ToArray lists items in Pop order, so logs(i) is the log file of the i-th
         ' popped license file.
-        Dim lics() As String = logfiles.ToArray
+        Dim logs() As String = logfiles.ToArray
         Dim i As Integer = 0
         While licfiles.Count > 0
-            get_lics(licfiles.Pop, lics(i))
+            get_lics(licfiles.Pop, logs(i))
             i += 1
         End While
         lst_log.Items.Add(lstsprt)
@@ -194,7 +194,7 @@ Public Class frm_main
         Dim sr As IO.StreamReader = New IO.StreamReader(fs)
         Dim line As String
         Dim lastserver As licserver = Nothing
-        Dim name As String
+        Dim entry As String
         Dim value As String
         Dim number As Integer
         Dim vendor As String
@@ -213,16 +213,16 @@ Public Class frm_main
                     Case "VENDOR"
                         lastserver.setservice(words(1))
                     Case "PACKAGE"
-                        name = readline2end(line, sr)
-                        words = name.Split(sprt, StringSplitOptions.RemoveEmptyEntries)
+                        entry = readline2end(line, sr)
+                        words = entry.Split(sprt, StringSplitOptions.RemoveEmptyEntries)
                         lastserver.addpackage(words(1))
                         lastserver.packages.Peek.service = words(2)
                         lastserver.packages.Peek.version = CType(words(3), Double)
                         lastserver.packages.Peek.code = words(4)
                         ' Components are taken from the first quoted string after COMPONENTS.
-                        Dim strt As Integer = name.IndexOf("""", name.IndexOf("COMPONENTS")) + 1
-                        Dim ln As Integer = name.IndexOf("""", strt) - strt
-                        Dim val As String = name.Substring(strt, ln)
+                        Dim strt As Integer = entry.IndexOf("""", entry.IndexOf("COMPONENTS")) + 1
+                        Dim ln As Integer = entry.IndexOf("""", strt) - strt
+                        Dim val As String = entry.Substring(strt, ln)
                         words = val.Split(sprt, StringSplitOptions.RemoveEmptyEntries)
 
                         For i As Integer = 0 To words.Length - 1
@@ -234,16 +234,16 @@ Public Class frm_main
                         Next
                         lastserver.addcomponents2licenses()
                     Case "INCREMENT"
-                        name = readline2end(line, sr)
-                        words = name.Split(sprt, StringSplitOptions.RemoveEmptyEntries)
+                        entry = readline2end(line, sr)
+                        words = entry.Split(sprt, StringSplitOptions.RemoveEmptyEntries)
                         lastserver.addincrement(words(1))
                         lastserver.increments.Peek.service = words(2)
                         lastserver.increments.Peek.version = CType(words(3), Double)
                         lastserver.increments.Peek.enddate = words(4)
                         lastserver.increments.Peek.number = CType(words(5), Integer)
                     Case "FEATURE"
-                        name = readline2end(line, sr)
-                        words = name.Split(sprt, StringSplitOptions.RemoveEmptyEntries)
+                        entry = readline2end(line, sr)
+                        words = entry.Split(sprt, StringSplitOptions.RemoveEmptyEntries)
                         lastserver.addfeature(words(1))
                         lastserver.features.Peek.service = words(2)
                         lastserver.features.Peek.version = CType(words(3), Double)
@@ -284,10 +284,10 @@ Public Class frm_main
 
     Public Sub lf_changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs)
         Dim linenr As Long
-        Dim yesterday As TimeSpan
+        Dim last_timeofday As TimeSpan
         Dim text1 As String = "File "
         Dim text2 As String = " has changed"
-        Dim tempFiles As String = Nothing
+        Dim tempFile As String = Nothing
         Dim lfs As FileStream = Nothing
         If rereading AndAlso Not sender Is Nothing Then Exit Sub
 
@@ -312,10 +312,10 @@ Public Class frm_main
             If lastserver Is Nothing Then Exit Sub
 
             'Create copy of logfile
-            tempFiles = Path.GetTempFileName
-            IO.File.Copy(e.FullPath, tempFiles, True)
+            tempFile = Path.GetTempFileName
+            IO.File.Copy(e.FullPath, tempFile, True)
 
-            lfs = New FileStream(tempFiles, FileMode.Open, FileAccess.ReadWrite)
+            lfs = New FileStream(tempFile, FileMode.Open, FileAccess.ReadWrite)
             Dim lsr As System.IO.StreamReader = New System.IO.StreamReader(lfs)
             Dim lines_arr() As licserver.timestamp = {}
 
@@ -372,7 +372,7 @@ Public Class frm_main
                             ' passed. A day-change marker with no date of its own is pushed, or
                             ' the TIMESTAMP marker on the same line is flagged. Neither happens
                             ' before the first TIMESTAMP.
-                            If timeofday < yesterday Then
+                            If timeofday < last_timeofday Then
                                 Dim new_time As Date = New Date
                                 new_time = new_time.Add(timeofday)
                                 If (lastserver.timestamps.Count > 0) Then
@@ -383,7 +383,7 @@ Public Class frm_main
                                     End If
                                 End If
                             End If
-                            yesterday = timeofday
+                            last_timeofday = timeofday
                         End If
                         linenr += 1
                     End If
@@ -454,11 +454,11 @@ Public Class frm_main
             Loop While Not lsr.EndOfStream
             lsr.Close()
             lfs.Close()
-            IO.File.Delete(tempFiles)
+            IO.File.Delete(tempFile)
         Catch exc As Exception
             ' The copy is closed and deleted after an error too.
             If Not lfs Is Nothing Then lfs.Close()
-            If Not tempFiles Is Nothing Then IO.File.Delete(tempFiles)
+            If Not tempFile Is Nothing Then IO.File.Delete(tempFile)
             MessageBox.Show(exc.Message)
         End Try
 
@@ -652,20 +652,20 @@ Public Class frm_main
 
             For Each per As licserver.license.period In lic.getperiods
                 Dim dat As licserver.license.period.period_data = per.getdata
-                Dim p_start As String = dat.time.ToString
+                Dim p_time As String = dat.time.ToString
                 Dim p_end As String = dat.p_end.ToString
                 ' TimeSpan.ToString writes 24 hours or more with days, e.g. "1.02:05:07", so such
-                ' durations show total hours instead, e.g. "26:05:07". p_start holds this duration
+                ' durations show total hours instead, e.g. "26:05:07". p_time holds this duration
                 ' text for the Duration column.
                 If dat.time.TotalHours >= 24 Then
                     Dim hrs As String = Truncate(dat.time.TotalHours).ToString.PadLeft(2, "0")
                     Dim min As String = dat.time.Minutes.ToString.PadLeft(2, "0")
                     Dim sec As String = dat.time.Seconds.ToString.PadLeft(2, "0")
-                    p_start = hrs & ":" & min & ":" & sec
+                    p_time = hrs & ":" & min & ":" & sec
                 End If
                 ' A period with no end date shows "in use".
                 If dat.p_end = Nothing Then p_end = "in use"
-                Dim words() As String = {serv, name, dat.user, dat.host, dat.p_start.ToString, p_end, p_start, dat.notice}
+                Dim words() As String = {serv, name, dat.user, dat.host, dat.p_start.ToString, p_end, p_time, dat.notice}
                 ' Server and license name appear only on the first row of each group.
                 serv = ""
                 name = ""
@@ -1148,8 +1148,8 @@ Public Class frm_main
     Private Sub men_context_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles men_context.Opening
         ' men_context has AutoSize off, so its height is set here: 84 fits four 20-pixel items,
         ' 104 fits five with Evaluate.
-        Dim x As Integer = 84
-        Dim y As Integer = x + 20
+        Dim menu_height As Integer = 84
+        Dim menu_height_eva As Integer = menu_height + 20
         If sender.GetType.Equals(GetType(ContextMenuStrip)) Then
             Dim cms As ContextMenuStrip = CType(sender, ContextMenuStrip)
             Dim itm As ToolStripItem = cms.Items.Item("men_btn_scroll")
@@ -1166,7 +1166,7 @@ Public Class frm_main
                     itm.Text = "Scroll down"
                 End If
                 men_btn_eva.Visible = False
-                men_context.Height = x
+                men_context.Height = menu_height
             ElseIf men_context.SourceControl.GetType.Equals(GetType(ListView)) Then
                 Dim lv As ListView = CType(men_context.SourceControl, ListView)
                 Dim state As Boolean = scrollstate(lv)
@@ -1180,10 +1180,10 @@ Public Class frm_main
                 ' Evaluate is offered only for the evaluation lists.
                 If lv.Equals(lsv_watch) Then
                     men_btn_eva.Visible = False
-                    men_context.Height = x
+                    men_context.Height = menu_height
                 ElseIf lv.Equals(lsv_log) Or lv.Equals(lsv_lic) Then
                     men_btn_eva.Visible = True
-                    men_context.Height = y
+                    men_context.Height = menu_height_eva
                 End If
             End If
         End If
@@ -1202,8 +1202,8 @@ Public Class frm_main
     End Sub
 
     Private Sub btn_lst_lics_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        For Each lic As licserver In licservers
-            lic.listlicenses()
+        For Each srv As licserver In licservers
+            srv.listlicenses()
             write2lstlog(lstsprt)
         Next
         If scrollstate(lst_log) Then
@@ -1213,11 +1213,11 @@ Public Class frm_main
 
     Private Sub btn_eval_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         lsv_log.Items.Clear()
-        For Each lic As licserver In licservers
-            Dim serv As String = lic.service
-            For Each cns As licserver.license In lic.getlicenses
-                Dim name As String = cns.name
-                For Each per As licserver.license.period In cns.getperiods
+        For Each srv As licserver In licservers
+            Dim serv As String = srv.service
+            For Each lic As licserver.license In srv.getlicenses
+                Dim name As String = lic.name
+                For Each per As licserver.license.period In lic.getperiods
                     Dim dat As licserver.license.period.period_data = per.getdata
                     Dim words() As String = {serv, name, dat.user, dat.host, dat.p_start.ToString, dat.p_end.ToString, _
                                              dat.time.ToString, dat.notice}
@@ -1232,11 +1232,11 @@ Public Class frm_main
         If lsv_log.Items.Count > 0 Then
             lsv_log.Items.Add("Summary")
         End If
-        For Each lic As licserver In licservers
-            Dim serv As String = lic.service
-            For Each cns As licserver.license In lic.getlicenses
-                Dim name As String = cns.name
-                Dim dat() As licserver.license.period.period_data = cns.evaluate
+        For Each srv As licserver In licservers
+            Dim serv As String = srv.service
+            For Each lic As licserver.license In srv.getlicenses
+                Dim name As String = lic.name
+                Dim dat() As licserver.license.period.period_data = lic.evaluate
                 For i = 0 To dat.Length - 1
                     Dim words() As String = {serv, name, dat(i).user, dat(i).host, "", "", _
                                              dat(i).time.ToString, dat(i).notice}

@@ -60,9 +60,7 @@ Public Class frm_main
             start.Close()
         End If
 
-        Dim d As Date = Date.Now
-        Dim n As String = d.ToString
-        Me.Text = Me.Text & ", started at " & n
+        Me.Text = Me.Text & ", started at " & Date.Now.ToString
 
         ' Taken before the loop below empties logfiles. read_reg pushes log and license paths in
         ' pairs, and ToArray lists items in Pop order, so logs(i) is the log file of the i-th
@@ -195,10 +193,7 @@ Public Class frm_main
         Dim line As String
         Dim lastserver As licserver = Nothing
         Dim entry As String
-        Dim value As String
         Dim number As Integer
-        Dim vendor As String
-        Dim date_str As String
 
         Do
             line = sr.ReadLine()
@@ -943,7 +938,6 @@ Public Class frm_main
                                     row.Append(sitm.Text & ",")
                                 Next
                             End If
-                            Dim row2write As String = row.ToString
                             If row.Length > 0 Then
                                 ' The trailing comma is removed from each row; the heading keeps
                                 ' its own.
@@ -1098,7 +1092,6 @@ Public Class frm_main
     Private Sub men_btn_clear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles men_btn_clear.Click
         ' Clears only the list the menu was opened on.
         If sender.GetType.Equals(GetType(ToolStripMenuItem)) Then
-            Dim itm As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
             If men_context.SourceControl.GetType.Equals(GetType(ListBox)) Then
                 Dim lb As ListBox = CType(men_context.SourceControl, ListBox)
                 lb.Items.Clear()
@@ -1111,8 +1104,6 @@ Public Class frm_main
 
     Private Sub men_btn_scroll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles men_btn_scroll.Click
         If sender.GetType.Equals(GetType(ToolStripMenuItem)) Then
-            Dim itm As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
-
             If men_context.SourceControl.GetType.Equals(GetType(ListBox)) Then
                 Dim lb As ListBox = CType(men_context.SourceControl, ListBox)
                 Dim state As Boolean = scrollstate(lb)

@@ -54,13 +54,11 @@ Public Class licserver
     End Sub
     Public Sub addcomponents2licenses()
         ' Only the package just read: the earlier ones have added theirs already.
-        For Each pck As package In {Me.packages.Peek}
-            Dim components() As String = pck.components.ToArray
-            ' Reversing puts the components in the order they were added to the package.
-            Array.Reverse(components)
-            For Each comp As String In components
-                Me.licenses.Push(New license(comp))
-            Next
+        Dim components() As String = Me.packages.Peek.components.ToArray
+        ' Reversing puts the components in the order they were added to the package.
+        Array.Reverse(components)
+        For Each comp As String In components
+            Me.licenses.Push(New license(comp))
         Next
     End Sub
     Public Sub listlicenses()
@@ -105,7 +103,7 @@ Public Class licserver
     Public Function checktimestamps() As timestamp()
         Dim ts_list() As timestamp = Me.timestamps.ToArray
         Dim ts_result As New Stack(Of timestamp)
-        ' Working in log order makes l - 1 the previous stamp and l + 1 the next one.
+        ' Working in log order makes l - 1 the previous stamp.
         Array.Reverse(ts_list)
 
         For l As Integer = 0 To ts_list.Length - 1
@@ -113,37 +111,11 @@ Public Class licserver
             ' stored entry. It also changes what the next pass sees as ts_last.
             Dim ts As timestamp = ts_list(l)
             Dim ts_last As timestamp = Nothing
-            Dim ts_next As timestamp = Nothing
-            Dim ld_last As Date
-            Dim lt_last As TimeSpan
             Dim d_diff As TimeSpan
-            Dim t_diff As TimeSpan
-            Dim o_diff As TimeSpan
-            Dim ld_next As Date
-            Dim lt_next As TimeSpan
-            Dim d_diff_n As TimeSpan
-            Dim t_diff_n As TimeSpan
-            Dim o_diff_n As TimeSpan
-            Dim ts_new As Boolean
-            Dim ts_new_n As Boolean
 
             If l > 0 Then
                 ts_last = ts_list(l - 1)
-                ld_last = ts_last.tsdate.Date
-                lt_last = ts_last.tsdate.TimeOfDay
                 d_diff = ts_last.tsdate.Date.Subtract(ts.tsdate.Date)
-                t_diff = ts_last.tsdate.TimeOfDay.Subtract(ts.tsdate.TimeOfDay)
-                o_diff = ts_last.tsdate.Subtract(ts.tsdate)
-                ts_new = ts_last.isnewday
-            End If
-            If l < ts_list.Length - 1 Then
-                ts_next = ts_list(l + 1)
-                ld_next = ts_next.tsdate.Date
-                lt_next = ts_next.tsdate.TimeOfDay
-                d_diff_n = ts_next.tsdate.Date.Subtract(ts.tsdate.Date)
-                t_diff_n = ts_next.tsdate.TimeOfDay.Subtract(ts.tsdate.TimeOfDay)
-                o_diff_n = ts_next.tsdate.Subtract(ts.tsdate)
-                ts_new_n = ts_next.isnewday
             End If
             ' Lets the form handle pending messages during a long pass, so event handlers may run
             ' mid-loop.
@@ -162,11 +134,9 @@ Public Class licserver
                     ts_result.Push(New timestamp(ts.tsdate, ts.linenr, True))
                 End If
             Else
-                ' For the first stamp d_diff stays zero, so it always lands in this branch.
+                ' A stamp of the previous one's day adds no marker. For the first stamp d_diff
+                ' stays zero.
                 If d_diff.TotalDays = 0 Then
-                    If t_diff.TotalHours > 0 Then
-                    Else
-                    End If
                 ElseIf d_diff.TotalDays = -1 Then
                     ' A stamp one calendar day later counts as a new day only if the previous
                     ' stamp already did.

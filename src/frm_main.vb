@@ -336,7 +336,7 @@ Public Class frm_main
             writer.Write(allLines.ToString)
             writer.Flush()
 
-            Dim allLinesAfterRepair As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\r\n")
+            Dim lineBreak As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("\r\n")
 
             'On startup create timestamp for all lines (dates)
             If sender Is Nothing Then
@@ -395,7 +395,7 @@ Public Class frm_main
 
             'Find the first line of the logfile to be parsed (not a blank line)
             lfs.Position = 0
-            allMatches = allLinesAfterRepair.Matches(allLines.ToString)
+            allMatches = lineBreak.Matches(allLines.ToString)
             Dim line_cnt As Integer = 1
             ' With the text ending in CR LF, Count - 2 is the break before the last line, so
             ' posStart is where that line begins; with no break before it, the line starts at 0.
@@ -420,7 +420,7 @@ Public Class frm_main
 
 
             If lastserver.lastloggedline = -1 AndAlso Not sender Is Nothing Then
-                lastserver.lastloggedline = allLinesAfterRepair.Matches(allLines.ToString).Count - line_cnt
+                lastserver.lastloggedline = lineBreak.Matches(allLines.ToString).Count - line_cnt
             End If
 
             'Parse every line in the logfile, if it has not been read before
@@ -1243,9 +1243,9 @@ Public Class frm_main
         End If
     End Sub
     Private Sub men_watch_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-        Dim num_lines As watch_context_menu = New watch_context_menu
-        num_lines.Location = System.Windows.Forms.Control.MousePosition
-        num_lines.num_lines.Value = nlines_in_watch
-        num_lines.ShowDialog()
+        Dim watch_menu As watch_context_menu = New watch_context_menu
+        watch_menu.Location = System.Windows.Forms.Control.MousePosition
+        watch_menu.num_lines.Value = nlines_in_watch
+        watch_menu.ShowDialog()
     End Sub
 End Class
